@@ -534,7 +534,7 @@ Partial Public Class frmMain
                 ' state, otherwise it takes that state. With two of 18 children unchecked,
                 ' checking one leaves the root Indeterminate; checking the second makes it
                 ' Checked.
-                If Not check.Equals(node.ParentNode.Nodes(i)("Checked")) Then
+                If Not check.Equals(CType(node.ParentNode.Nodes(i)("Checked"), CheckState)) Then
                     b = Not b
                     Exit Do
                 End If
