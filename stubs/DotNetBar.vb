@@ -146,6 +146,7 @@ Namespace Global.DevComponents.DotNetBar
                     Else
                         view = New ToolStripButton(item.Text)
                     End If
+                    view.Name = strName
                     AddHandler view.Click, Sub() RaiseEvent ItemClick(item, EventArgs.Empty)
                     b.Strip.Items.Add(view)
                     item.Views.Add(view)

@@ -43,7 +43,7 @@ Namespace Global.PCL
                 If p.ProcessName = current.ProcessName Then Return True
                 ' Under Mono another program's process is named mono; its command line names the assembly.
                 Try
-                    If Array.Exists(IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(Chr(0)), Function(a) IO.Path.GetFileName(a) = strExe) Then Return True
+                    If p.ProcessName.StartsWith("mono") AndAlso Array.Exists(IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(Chr(0)), Function(a) IO.Path.GetFileName(a) = strExe) Then Return True
                 Catch ex As Exception
                 End Try
             Next
@@ -86,7 +86,11 @@ Namespace Global.PCL
     Public Class RegistryJump
         ''' <summary>Records the key as regedit's LastKey and starts regedit.</summary>
         Public Shared Sub RegEditJump(ByVal keyPath As String, ByVal valueName As String)
-            Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Applets\Regedit").SetValue("LastKey", keyPath)
+            Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Applets\Regedit")
+                key.SetValue("LastKey", keyPath)
+                ' Written out now, so that the regedit process reads it.
+                key.Flush()
+            End Using
             Process.Start("regedit")
         End Sub
     End Class
