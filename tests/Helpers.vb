@@ -5,7 +5,7 @@ Imports DevExpress.XtraTreeList.Nodes
 
 ''' <summary>Drives the program's windows as a user would.</summary>
 Module UI
-    Public ReadOnly ConfigFile As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config.ini")
+    Public ReadOnly ConfigFile As String = IO.Path.Combine(Application.StartupPath, "Config.ini")
 
     ''' <summary>The main window, made and shown as SubMain makes it.</summary>
     Function NewMain() As frmMain
