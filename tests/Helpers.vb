@@ -44,7 +44,7 @@ Module UI
     End Function
 
     ''' <summary>
-    ''' Runs the action and answers each message box shown meanwhile with the reply; other modal
+    ''' Runs the action and answers each message box shown meanwhile with the reply; other open
     ''' windows go to the handler. Returns the texts of the message boxes, which are also printed.
     ''' </summary>
     Function Replying(ByVal reply As DialogResult, ByVal action As Action, Optional ByVal handler As Action(Of Form) = Nothing) As List(Of String)
@@ -53,7 +53,7 @@ Module UI
         AddHandler answer.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
-                    If Not f.Visible OrElse Not f.Modal OrElse f.DialogResult <> DialogResult.None Then Continue For
+                    If Not f.Visible OrElse f.DialogResult <> DialogResult.None Then Continue For
                     Dim text As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                     If text IsNot Nothing Then
                         texts.Add(CStr(text.GetValue(f)))
