@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Environment
 Imports Microsoft.Win32
 Imports Microsoft.Win32.Registry
+Imports PCL
 
 ''' <summary>
 ''' What each scan category finds. Categories are numbered as the children of the tree's root in
@@ -20,6 +21,15 @@ Module ScanReg
     Private Const strNetClass As String = "{4D36E972-E325-11CE-BFC1-08002BE10318}"
     Private objScanning As frmScanning
     Private intCategory As Integer
+
+    ''' <summary>
+    ''' The keys of Config.ini's safe list, read as ISRepeat reads them: the element after the last
+    ''' Chr(0) is empty.
+    ''' </summary>
+    Public Function ReadSkipKeys() As String()
+        Dim strKeys() As String = MyClsAccessINI.INIRead(Application.StartupPath & "\Config.ini", "RegistrySkipKeys").Split(Chr(0))
+        Return strKeys.Take(strKeys.Length - 1).ToArray
+    End Function
 
     Public Sub ScanCategory(ByVal index As Integer, ByVal frmScan As frmScanning)
         objScanning = frmScan

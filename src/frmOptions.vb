@@ -3,11 +3,7 @@ Public Class frmOptions
     Private strConfigFile As String = Application.StartupPath & "\Config.ini"
 
     Private Sub frmOptions_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The safe list is read as ISRepeat reads it: the element after the last Chr(0) is empty.
-        Dim strKeys() As String = MyClsAccessINI.INIRead(strConfigFile, "RegistrySkipKeys").Split(Chr(0))
-        For i As Integer = 0 To strKeys.Length - 2
-            lstSkipKeys.Items.Add(strKeys(i))
-        Next
+        lstSkipKeys.Items.AddRange(ScanReg.ReadSkipKeys())
     End Sub
 
     Private Sub btnRemove_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRemove.Click

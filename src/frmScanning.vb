@@ -1,4 +1,3 @@
-Imports PCL
 Public Class frmScanning
     ''' <summary>
     ''' Set by frmMain_Load before any scan; each scan is a new dialog, so the reference is shared.
@@ -11,11 +10,7 @@ Public Class frmScanning
     ''' </summary>
     Private Sub frmScanning_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         objFrmMain.livScanReg.Items.Clear()
-        ' The safe list is read as ISRepeat reads it: the element after the last Chr(0) is empty.
-        Dim strKeys() As String = MyClsAccessINI.INIRead(Application.StartupPath & "\Config.ini", "RegistrySkipKeys").Split(Chr(0))
-        For i As Integer = 0 To strKeys.Length - 2
-            ScanReg.SkipKeys.Add(strKeys(i))
-        Next
+        ScanReg.SkipKeys.AddRange(ScanReg.ReadSkipKeys())
         Dim nodeRoot As DevExpress.XtraTreeList.Nodes.TreeListNode = objFrmMain.TreeList1.Nodes.Item(0)
         Dim lstChecked As List(Of DevExpress.XtraTreeList.Nodes.TreeListNode) = nodeRoot.Nodes.FindAll(Function(n) CType(n.GetValue("Checked"), CheckState) <> CheckState.Unchecked)
         pbScan.Maximum = lstChecked.Count

@@ -14,29 +14,22 @@ Public Class BackupTests
                         End Sub)
     End Function
 
-    Private Shared Sub SetValue(ByVal name As String, ByVal value As Object, Optional ByVal path As String = "Software\WaphBackup")
-        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(path)
-            key.SetValue(name, value)
-            key.Flush()
-        End Using
-    End Sub
-
     Public Sub New()
         ' The file dialogs open in the folder used last; it must exist.
-        SetValue("BackupRegistryDirectory", IO.Path.GetTempPath.TrimEnd("/"c), "Software\ALLALIX\WAPH")
+        WriteValue(Registry.CurrentUser, "Software\ALLALIX\WAPH", "BackupRegistryDirectory", IO.Path.GetTempPath.TrimEnd("/"c))
         IO.Directory.CreateDirectory(folder)
     End Sub
 
     <Fact>
     Public Sub RestoreBringsBackWhatTheBackupWrote()
         Dim file As String = IO.Path.Combine(folder, "small.reg")
-        SetValue("keep", "original")
+        WriteValue(Registry.CurrentUser, "Software\WaphBackup", "keep", "original")
         Try
             Dim F As frmMain = NewMain()
             Assert.Equal({"备份注册表失败！"}, ClickChoosing(F, "BIBackupRegistry", file, DialogResult.OK))
             Assert.False(F.blnRegBackuped)
             Assert.Contains("""keep""=""original""", IO.File.ReadAllText(file))
-            SetValue("keep", "changed")
+            WriteValue(Registry.CurrentUser, "Software\WaphBackup", "keep", "changed")
             Assert.Equal({"注册表已恢复！"}, ClickChoosing(F, "BIRestoreRegistry", file, DialogResult.OK))
             Assert.Equal("original", Registry.CurrentUser.OpenSubKey("Software\WaphBackup").GetValue("keep"))
             Assert.Equal(folder, F.ofdResRegistry.InitialDirectory)
@@ -48,7 +41,7 @@ Public Class BackupTests
 
     <Fact>
     Public Sub ABackupOver30MBCountsAndDeleteNoLongerAsks()
-        SetValue("big", New Byte(6 * 1024 * 1024) {}, "Software\WaphBigBackup")
+        WriteValue(Registry.CurrentUser, "Software\WaphBigBackup", "big", New Byte(6 * 1024 * 1024) {})
         Try
             Dim F As frmMain = NewMain()
             Assert.Equal({"注册表备份完成，是否查看备份文件？"}, ClickChoosing(F, "BIBackupRegistry", IO.Path.Combine(folder, "big.reg"), DialogResult.Yes))

@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports Microsoft.Win32
 Imports DevExpress.XtraTreeList.Nodes
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -34,6 +35,14 @@ Module UI
         Dim row As Integer = If(node.ParentNode Is Nothing, 1, 2 + node.ParentNode.Nodes.IndexOf(node))
         Dim x As Integer = If(node.ParentNode Is Nothing, 8, 24)
         GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F.TreeList1, {New MouseEventArgs(MouseButtons.Left, 1, x, row * 20 + 10, 0)})
+    End Sub
+
+    ''' <summary>Sets the value and writes it out at once, for another process to read.</summary>
+    Sub WriteValue(ByVal hive As RegistryKey, ByVal path As String, ByVal name As String, ByVal value As Object)
+        Using key As RegistryKey = hive.CreateSubKey(path)
+            key.SetValue(name, value)
+            key.Flush()
+        End Using
     End Sub
 
     ''' <summary>A row as the scan adds it.</summary>

@@ -10,28 +10,20 @@ Public Class ScanTests
         Return F.livScanReg.Items.Cast(Of ListViewItem).Select(Function(i) String.Join("|", i.Text, i.SubItems(1).Text, i.SubItems(2).Text, i.SubItems(4).Text, i.SubItems(5).Text)).ToList
     End Function
 
-    ' Written out at once, for a scan in another process.
-    Private Shared Sub SetValue(ByVal hive As RegistryKey, ByVal path As String, ByVal name As String, ByVal value As Object)
-        Using key As RegistryKey = hive.CreateSubKey(path)
-            key.SetValue(name, value)
-            key.Flush()
-        End Using
-    End Sub
-
     Private Shared Sub MakeEntries()
-        SetValue(Registry.ClassesRoot, "waphtest.gone\shell\open\command", "", "C:\gone\app.exe ""%1""")
-        SetValue(Registry.ClassesRoot, "waphtest.ok\shell\open\command", "", "/usr/bin/mono ""%1""")
-        SetValue(Registry.ClassesRoot, Clsid & "\InprocServer32", "", "C:\gone\x.dll")
-        SetValue(Registry.ClassesRoot, ".waphgone", "", "waphtest.missing")
-        SetValue(Registry.ClassesRoot, ".waphok", "", "waphtest.ok")
-        SetValue(Registry.LocalMachine, Windows & "App Paths\waphgone.exe", "", "C:\gone\waphgone.exe")
-        SetValue(Registry.LocalMachine, Windows & "App Paths\waphskipped.exe", "", "C:\gone\waphskipped.exe")
-        SetValue(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Run", "WaphGone", "C:\gone\run.exe /start")
-        SetValue(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Run", "WaphOk", "\usr\bin\mono")
+        WriteValue(Registry.ClassesRoot, "waphtest.gone\shell\open\command", "", "C:\gone\app.exe ""%1""")
+        WriteValue(Registry.ClassesRoot, "waphtest.ok\shell\open\command", "", "/usr/bin/mono ""%1""")
+        WriteValue(Registry.ClassesRoot, Clsid & "\InprocServer32", "", "C:\gone\x.dll")
+        WriteValue(Registry.ClassesRoot, ".waphgone", "", "waphtest.missing")
+        WriteValue(Registry.ClassesRoot, ".waphok", "", "waphtest.ok")
+        WriteValue(Registry.LocalMachine, Windows & "App Paths\waphgone.exe", "", "C:\gone\waphgone.exe")
+        WriteValue(Registry.LocalMachine, Windows & "App Paths\waphskipped.exe", "", "C:\gone\waphskipped.exe")
+        WriteValue(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Run", "WaphGone", "C:\gone\run.exe /start")
+        WriteValue(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Run", "WaphOk", "\usr\bin\mono")
         For Each code As String In {"9991", "9992", "9993"}
-            SetValue(Registry.LocalMachine, Windows & "Telephony\Country List\" & code, "Name", code)
+            WriteValue(Registry.LocalMachine, Windows & "Telephony\Country List\" & code, "Name", code)
         Next
-        SetValue(Registry.CurrentUser, "Control Panel\International", "iCountry", "9992")
+        WriteValue(Registry.CurrentUser, "Control Panel\International", "iCountry", "9992")
     End Sub
 
     Private Shared Sub RemoveEntries()
@@ -92,7 +84,7 @@ Public Class ScanTests
         Try
             Dim F As frmMain = NewMain()
             ClickCheckImage(F, F.TreeList1.Nodes(0).Nodes(16))
-            SetValue(Registry.CurrentUser, "Control Panel\Appearance", "Current", "WaphA")
+            WriteValue(Registry.CurrentUser, "Control Panel\Appearance", "Current", "WaphA")
             ClickItem(F, "BIScan")
             Assert.Contains("HKEY_CURRENT_USER|Control Panel\Appearance\Schemes|WaphB|冗余的窗口配色方案|value", Rows(F))
             Assert.DoesNotContain(Rows(F), Function(r) r.Contains("WaphA"))
