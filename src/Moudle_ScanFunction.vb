@@ -78,7 +78,7 @@ Module Moudle_ScanFunction
                     ' When no file path is found, Exit Try falls through to the directory and
                     ' MaxVersion checks below.
                     If FilePath = "" Then Exit Try
-                    Return Not FileOrDirIsExist(strValue)
+                    Return Not FileOrDirIsExist(FilePath)
                 Else
                     Return Not FullPathEnvironmentVariablesExist(strValue)
                 End If
@@ -97,7 +97,7 @@ Module Moudle_ScanFunction
         End If
 
         '并处理带宏的MaxVerX
-        If Regex.Split(strValue, "\MaxVersion\").Length = 2 AndAlso strValue.Length > 3 Then
+        If Regex.Split(strValue, "\\MaxVersion\\").Length = 2 AndAlso strValue.Length > 3 Then
             '执行操作
             If FileOrDirIsExist(strValue) Then Return False '判断带扩展名的完整是否存在
             Dim strInvalid As String = MyClsRegex.GetMatchedFilePath(strValue)
@@ -124,7 +124,7 @@ Module Moudle_ScanFunction
                     End If
                     '处理特殊情况 ?-4: HKEY_CLASSES_ROOT\rhpfile\shell\反病毒分析\command=>C:\Program Files\Rising\Rav\sysinfo.dll=>C:\Program Files\Rising\Rav\sysinfo.dll |xx.xxx.xxx
                     If strInvalid.Contains(" |") Then
-                        strInvalid = Regex.Split(strInvalid, " |")(0)
+                        strInvalid = Regex.Split(strInvalid, " \|")(0)
                         strInvalid = MyClsRegex.GetMatchedFilePath(strInvalid)
                     End If
                     '判断是否是空
@@ -141,7 +141,7 @@ Module Moudle_ScanFunction
                 ' before the existence check.
                 If MyClsRegex.IsDirectory(strValue) Then
                     If Not IO.Path.HasExtension(strValue) Then
-                        strValue = Regex.Split(strValue, " |")(0)
+                        strValue = Regex.Split(strValue, " \|")(0)
                         strValue = Regex.Split(strValue, ".exe ")(0)
                         strValue = Regex.Split(strValue, " """)(0)
                         strValue = strValue.Split(";"c)(0)
@@ -196,9 +196,9 @@ Module Moudle_ScanFunction
             If strRundll <> "" Then
                 strRundll = strRundll.ToLower
                 If Not strRundll.Contains("rundll32 ") Then
-                    ' Without a following space, the text after "rundll32" is kept. For example,
-                    ' "rundll32.exe x.dll,F" becomes ".exe x.dll,F".
-                    strRundll = Trim(Regex.Split(strRundll, "rundll32")(1))
+                    ' Without a following space, the text after "rundll32" or "rundll32.exe" is kept.
+                    ' For example, "rundll32.exe x.dll,F" becomes "x.dll,F".
+                    strRundll = Trim(Regex.Split(strRundll, "rundll32(?:\.exe)?")(1))
                 ElseIf strRundll.Contains("rundll32 ") Then
                     strRundll = Trim(Regex.Split(strRundll, "rundll32 ")(1))
                 Else
@@ -211,7 +211,7 @@ Module Moudle_ScanFunction
                         tmp = Trim(tmp.Replace("""", ""))
                     End If
                     If tmp.StartsWith("\") Then
-                        tmp = GetSystemRoot()(0) & tmp
+                        tmp = GetSystemRoot()(0) & ":" & tmp
                     End If
                     'rundll32 user32.dll Sleep
                     If Not tmp.Contains("\") Then
