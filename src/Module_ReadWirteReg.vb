@@ -39,6 +39,7 @@ Module Module_ReadWirteReg
                     End If
                 End If
             Next
+            RegKey.Close()
         End If
         Return FinalString
     End Function
@@ -57,6 +58,7 @@ Module Module_ReadWirteReg
             ' Writing the same path again overwrites the existing value, so duplicates collapse
             ' into one entry.
             RegKey.SetValue(KeyName, "")
+            RegKey.Close()
             Return True
         Else
             Return False
@@ -76,6 +78,7 @@ Module Module_ReadWirteReg
         If RegKey IsNot Nothing Then
             ' False means deleting a path that is not in the list does not throw.
             RegKey.DeleteValue(KeyName, False)
+            RegKey.Close()
             Return True
         Else
             Return False
