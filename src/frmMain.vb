@@ -239,6 +239,7 @@ Partial Public Class frmMain
         Dim intI As Integer
         Dim lvicc As ListView.CheckedListViewItemCollection
         lvicc = ListViewName.CheckedItems
+        Dim intCount As Integer = lvicc.Count
         Dim regkLoop As RegistryKey
         Dim strRegKey As String
         Dim strType As String
@@ -259,9 +260,9 @@ Partial Public Class frmMain
             ' Column 5 is the hidden delete-type column: "key" removes the whole subtree at the
             ' path in column 1, anything else removes only the value named in column 2.
             strType = lviLoopTemp.SubItems(5).Text
-            ' A True result ends the loop at once; rows already handled are gone and the rest stay
+            ' A True result ends the loop at once; rows already deleted are gone and the rest stay
             ' checked.
-            If objPD.UpdateProgress(intI, lvicc.Count, "正在删除 " & strRegKey & "\" & strNode & "\" & strKeyNameOrKeyValue) Then
+            If objPD.UpdateProgress(intI, intCount, "正在删除 " & strRegKey & "\" & strNode & "\" & strKeyNameOrKeyValue) Then
                 objPD.Dispose()
                 Enabled = True
                 Exit Sub
@@ -281,15 +282,16 @@ Partial Public Class frmMain
             Try
                 If strType = "key" Then
                     regkLoop.DeleteSubKeyTree(strNode)
+                    lviLoopTemp.Remove()
                     Exit Try
                 End If
                 ' Passing False means a value that is already gone raises no error. Any exception
                 ' here, including a hive outside the four cases leaving regkLoop Nothing, is
-                ' caught, and the row is still removed below.
+                ' caught before the row is removed, so a row that could not be deleted stays.
                 regkLoop.OpenSubKey(strNode, True).DeleteValue(strKeyNameOrKeyValue, False)
+                lviLoopTemp.Remove()
             Catch
             End Try
-            lviLoopTemp.Remove()
             intI += 1
             Application.DoEvents()
         Next

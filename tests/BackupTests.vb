@@ -46,7 +46,7 @@ Public Class BackupTests
             Dim F As frmMain = NewMain()
             Assert.Equal({"注册表备份完成，是否查看备份文件？"}, ClickChoosing(F, "BIBackupRegistry", IO.Path.Combine(folder, "big.reg"), DialogResult.Yes))
             Assert.True(F.blnRegBackuped)
-            AddRow(F, "HKEY_CURRENT_USER", "Software\WaphMissing", "", "key")
+            AddRow(F, "HKEY_CURRENT_USER", "Software\WaphBigBackup", "", "key")
             F.livScanReg.Items(0).Checked = False
             F.livScanReg.Items(0).Checked = True
             Assert.Empty(Replying(DialogResult.No, Sub() ClickItem(F, "BIDelete")))

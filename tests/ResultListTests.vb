@@ -49,15 +49,20 @@ Public Class ResultListTests
     Public Sub CancelInTheProgressWindowStopsTheDeletion()
         Dim F As frmMain = NewMain()
         For i As Integer = 1 To 300
-            AddRow(F, "HKEY_CURRENT_USER", "Software\WaphMissing\" & i, "", "key")
+            Registry.CurrentUser.CreateSubKey("Software\WaphCancel\" & i).Close()
+            AddRow(F, "HKEY_CURRENT_USER", "Software\WaphCancel\" & i, "", "key")
         Next
         F.livScanReg.Items(0).Checked = False
         F.livScanReg.Items(0).Checked = True
-        Replying(DialogResult.No, Sub() ClickItem(F, "BIDelete"),
-                 Sub(w) If w.Text = "删除注册表项目" Then w.Controls.OfType(Of Button).Single.PerformClick())
-        Assert.NotEqual(0, F.livScanReg.Items.Count)
-        Assert.Equal(F.livScanReg.Items.Count, F.livScanReg.CheckedItems.Count)
-        Assert.Equal("Software\WaphMissing\300", F.livScanReg.Items(F.livScanReg.Items.Count - 1).SubItems(1).Text)
+        Try
+            Replying(DialogResult.No, Sub() ClickItem(F, "BIDelete"),
+                     Sub(w) If w.Text = "删除注册表项目" Then w.Controls.OfType(Of Button).Single.PerformClick())
+            Assert.NotEqual(0, F.livScanReg.Items.Count)
+            Assert.Equal(F.livScanReg.Items.Count, F.livScanReg.CheckedItems.Count)
+            Assert.Equal("Software\WaphCancel\300", F.livScanReg.Items(F.livScanReg.Items.Count - 1).SubItems(1).Text)
+        Finally
+            Registry.CurrentUser.DeleteSubKeyTree("Software\WaphCancel", False)
+        End Try
     End Sub
 
     <Fact>
