@@ -20,8 +20,9 @@ Module ScanFunction
         If strValue.Contains("%") Then
             strValue = ExpandEnvironmentVariables(strValue)
         End If
-        ' Collapses doubled separators, e.g. "C:\\a\\b.exe" to "C:\a\b.exe".
-        If strValue.Contains("\\") Then strValue = strValue.Replace("\\", "\")
+        ' Collapses doubled separators inside a path, e.g. "C:\\a\\b.exe" to "C:\a\b.exe"; the
+        ' leading "\\" of a network path (at the start or after a space or quote) stays.
+        If strValue.Contains("\\") Then strValue = Regex.Replace(strValue, "(?<=[^\s""])\\\\", "\")
         If strValue.ToLower.Contains("rundll32") Then
             Try
                 strValue = ExeFromRundll(strValue)
