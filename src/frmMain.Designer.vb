@@ -226,7 +226,7 @@ Partial Class frmMain
         '
         Me.TreeListColumn1.Caption = "选项"
         Me.TreeListColumn1.FieldName = "Options"
-        Me.TreeListColumn1.MinWidth = 369
+        Me.TreeListColumn1.MinWidth = 36
         Me.TreeListColumn1.Name = "TreeListColumn1"
         Me.TreeListColumn1.VisibleIndex = 0
         Me.TreeListColumn1.Width = 166
