@@ -425,7 +425,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub livScanFile_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles livScanReg.SelectedIndexChanged
+    Private Sub livScanReg_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles livScanReg.SelectedIndexChanged
         Try
             If livScanReg.SelectedItems.Count > 0 Then
                 DotNetBarManager1.GetItem("BIOpenRegistry").Enabled = True
@@ -446,7 +446,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Clearing the selection fires SelectedIndexChanged, which disables the open and skip buttons.
     ''' </summary>
-    Private Sub livScanFile_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles livScanReg.LostFocus
+    Private Sub livScanReg_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles livScanReg.LostFocus
         If livScanReg.SelectedItems.Count > 0 Then
             livScanReg.SelectedItems(0).Selected = False
         End If
