@@ -62,28 +62,28 @@ Partial Public Class frmMain
         DotNetBarManager1.GetItem("BIOpenRegistry").Enabled = False
         DotNetBarManager1.GetItem("BIAddToSkip").Enabled = False
 
-        ' The second array value is the CheckState for the Checked column (1 Checked, 0
-        ' Unchecked). The two numbers after the parent id pick images from ilTreeList, so
-        ' extensions use 17 and local connection names 18.
-        Dim nodeRoot As DevExpress.XtraTreeList.Nodes.TreeListNode = Me.TreeList1.AppendNode(New Object() {"注册表项目", 1}, -1, 0, 0, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描文件类型及关联", 1}, nodeRoot.Id, 1, 1, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的ActiveX和COM", 1}, nodeRoot.Id, 2, 2, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描注册表中的错误信息", 1}, nodeRoot.Id, 3, 3, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的扩展名", 1}, nodeRoot.Id, 17, 17, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的软件项目", 1}, nodeRoot.Id, 4, 4, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的反安装信息", 1}, nodeRoot.Id, 5, 5, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的共享DLL", 1}, nodeRoot.Id, 6, 6, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的AppPath", 1}, nodeRoot.Id, 7, 7, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描[程序]菜单中的无效信息", 1}, nodeRoot.Id, 8, 8, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描失效的帮助信息", 1}, nodeRoot.Id, 9, 9, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的解码器驱动", 1}, nodeRoot.Id, 10, 10, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的本地连接名称", 1}, nodeRoot.Id, 18, 18, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描失效的字体", 1}, nodeRoot.Id, 11, 11, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描失效的声音", 1}, nodeRoot.Id, 12, 12, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描冗余的国家和地区列表", 1}, nodeRoot.Id, 13, 13, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描冗余的多国时区", 1}, nodeRoot.Id, 14, 14, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描冗余的窗口配色方案", 0}, nodeRoot.Id, 15, 15, 1)
-        nodeRoot.TreeList.AppendNode(New Object() {"扫描冗余的鼠标外观方案", 0}, nodeRoot.Id, 16, 16, 1)
+        ' The second array value is the CheckState for the Checked column. The two numbers
+        ' after the parent id pick images from ilTreeList, so extensions use 17 and local
+        ' connection names 18.
+        Dim nodeRoot As DevExpress.XtraTreeList.Nodes.TreeListNode = Me.TreeList1.AppendNode(New Object() {"注册表项目", CheckState.Checked}, -1, 0, 0, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描文件类型及关联", CheckState.Checked}, nodeRoot.Id, 1, 1, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的ActiveX和COM", CheckState.Checked}, nodeRoot.Id, 2, 2, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描注册表中的错误信息", CheckState.Checked}, nodeRoot.Id, 3, 3, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的扩展名", CheckState.Checked}, nodeRoot.Id, 17, 17, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的软件项目", CheckState.Checked}, nodeRoot.Id, 4, 4, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的反安装信息", CheckState.Checked}, nodeRoot.Id, 5, 5, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的共享DLL", CheckState.Checked}, nodeRoot.Id, 6, 6, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的AppPath", CheckState.Checked}, nodeRoot.Id, 7, 7, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描[程序]菜单中的无效信息", CheckState.Checked}, nodeRoot.Id, 8, 8, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描失效的帮助信息", CheckState.Checked}, nodeRoot.Id, 9, 9, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的解码器驱动", CheckState.Checked}, nodeRoot.Id, 10, 10, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描无效的本地连接名称", CheckState.Checked}, nodeRoot.Id, 18, 18, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描失效的字体", CheckState.Checked}, nodeRoot.Id, 11, 11, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描失效的声音", CheckState.Checked}, nodeRoot.Id, 12, 12, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描冗余的国家和地区列表", CheckState.Checked}, nodeRoot.Id, 13, 13, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描冗余的多国时区", CheckState.Checked}, nodeRoot.Id, 14, 14, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描冗余的窗口配色方案", CheckState.Unchecked}, nodeRoot.Id, 15, 15, 1)
+        nodeRoot.TreeList.AppendNode(New Object() {"扫描冗余的鼠标外观方案", CheckState.Unchecked}, nodeRoot.Id, 16, 16, 1)
 
         Me.TreeList1.ExpandAll()
 
@@ -536,7 +536,7 @@ Partial Public Class frmMain
                 ' state, otherwise it takes that state. With two of 18 children unchecked,
                 ' checking one leaves the root Indeterminate; checking the second makes it
                 ' Checked.
-                If Not check.Equals(CType(node.ParentNode.Nodes(i)("Checked"), CheckState)) Then
+                If Not check.Equals(node.ParentNode.Nodes(i)("Checked")) Then
                     b = Not b
                     Exit Do
                 End If
