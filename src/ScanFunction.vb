@@ -184,7 +184,7 @@ Module ScanFunction
 
     Private Function GetSystemRoot() As String
         ' Two levels above the system directory, e.g. "C:\Windows\System32" gives "C:\".
-        Return Directory.GetParent(Directory.GetParent(SystemDirectory.ToString).ToString).ToString
+        Return Directory.GetParent(Directory.GetParent(SystemDirectory).ToString).ToString
     End Function
 
 End Module
