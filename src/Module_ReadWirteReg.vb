@@ -21,7 +21,7 @@ Module Module_ReadWirteReg
     ''' <param name="LowerString"></param>
     ''' <returns></returns>
     Public Function GetSkippedKeys(Optional LowerString As Boolean = False) As List(Of String)
-        Dim FinalString As New List(Of String)
+        Dim SkippedKeys As New List(Of String)
         Dim RegKey As RegistryKey
         ' Opened read-only; if the key does not exist yet, an empty list is returned.
         RegKey = Registry.CurrentUser.OpenSubKey(configSkipKeyName)
@@ -33,15 +33,15 @@ Module Module_ReadWirteReg
                 If SingleItem <> "" Then
                     If LowerString Then
                         ' With LowerString set, every name comes back lower-cased.
-                        FinalString.Add(SingleItem.ToLower)
+                        SkippedKeys.Add(SingleItem.ToLower)
                     Else
-                        FinalString.Add(SingleItem)
+                        SkippedKeys.Add(SingleItem)
                     End If
                 End If
             Next
             RegKey.Close()
         End If
-        Return FinalString
+        Return SkippedKeys
     End Function
 
     ''' <summary>

@@ -45,20 +45,20 @@ Module Moudle_ScanFunction
             Try
                 Dim strGUID As String = strValue.Split("\"c)(0)
                 If strGUID.StartsWith("::{") AndAlso strGUID.EndsWith("}") Then
-                    Dim desPath As String = strGUID.Replace("::{", "")
-                    desPath = desPath.Replace("}", "")
+                    Dim guidText As String = strGUID.Replace("::{", "")
+                    guidText = guidText.Replace("}", "")
 
                     Dim FieldList As FieldInfo() = GetType(KnownFolderIdentifier).GetFields(BindingFlags.Public Or BindingFlags.Static)
                     For Each finfo As FieldInfo In FieldList
                         If finfo.FieldType Is GetType(Guid) Then
                             ' Guid.ToString gives the form without braces, so the comparison
                             ' ignores case only.
-                            If finfo.GetValue(Nothing).ToString.Equals(desPath, StringComparison.OrdinalIgnoreCase) Then
-                                Dim state = KnownFolderManager.GetKnownFolder(New Guid(desPath)).Path
-                                If state = "" Then
+                            If finfo.GetValue(Nothing).ToString.Equals(guidText, StringComparison.OrdinalIgnoreCase) Then
+                                Dim knownFolderPath = KnownFolderManager.GetKnownFolder(New Guid(guidText)).Path
+                                If knownFolderPath = "" Then
                                     Exit For
                                 Else
-                                    strValue = strValue.Replace(strGUID, state)
+                                    strValue = strValue.Replace(strGUID, knownFolderPath)
                                     Exit For
                                 End If
                             End If
@@ -147,11 +147,11 @@ Module Moudle_ScanFunction
                         strValue = strValue.Split(";"c)(0)
                         If FileOrDirIsExist(strValue) Then Return False
 
-                        '加上前缀 
-                        For Each prefix As String In sysPathEXT
+                        '加上扩展名
+                        For Each extension As String In sysPathEXT
                             ' Tries each PATHEXT extension on the bare path. For example,
                             ' "C:\tools\app" is also checked as "C:\tools\app.EXE".
-                            If FileOrDirIsExist(strValue & prefix) Then Return False
+                            If FileOrDirIsExist(strValue & extension) Then Return False
                         Next
                         Return True
                     Else
