@@ -13,7 +13,7 @@ Public Class StartTests
         Assert.Equal("注册表项目", root.GetValue("Options"))
         Assert.Equal(18, root.Nodes.Count)
         Assert.Equal("扫描冗余的鼠标外观方案", root.Nodes(17).GetValue("Options"))
-        Assert.Equal(0, CInt(root.Nodes(17).GetValue("Checked")))
+        Assert.Equal(CheckState.Unchecked, CType(root.Nodes(17).GetValue("Checked"), CheckState))
         Assert.Equal("欢迎使用WAPH", Status(F))
         For Each name As String In {"BISelectAll", "BIDeselectAll", "BIDelete", "BIOpenRegistry", "BIAddToSkip"}
             Assert.False(ToolbarItem(F, name).Enabled, name)
